@@ -46,6 +46,8 @@ Public Class DistributeLayerForm
 
         End If
 
+        SaveIni()
+
         Ckit.swApplication.UserControl = True
 
         swDoc = Ckit.swApplication.ActiveDoc
@@ -149,6 +151,30 @@ Public Class DistributeLayerForm
             Call GetCompChild(ChiCom, Level + 1)
         Next
 
+    End Sub
+
+    ' Puts the component on the layer that the form's options name, creating the layer when it is
+    ' missing. A component with no such name keeps its layer.
+    Sub LayerChange(ByVal comp As DrawingComponent)
+        Dim pLayerBaseName As String
+        Dim swComp As Component2 = comp.Component
+
+        ActiveConfigName = swComp.ReferencedConfiguration
+        If OptL2.Checked = True Then
+            pLayerBaseName = comp.Name
+            ' Without OptD2 the instance number after the last "-" goes, so all instances share a layer.
+            If OptD2.Checked = False And InStrRev(pLayerBaseName, "-") > 0 Then
+                pLayerBaseName = Strings.Left(pLayerBaseName, InStrRev(pLayerBaseName, "-") - 1)
+            End If
+        ElseIf OptL3.Checked = True Then
+            pLayerBaseName = CType(swComp.GetModelDoc2(), ModelDoc2).CustomInfo2("", TZokusei.Text)
+        Else
+            pLayerBaseName = CType(swComp.GetModelDoc2(), ModelDoc2).CustomInfo2(ActiveConfigName, TConfig.Text)
+        End If
+        If pLayerBaseName = "" Then Exit Sub
+
+        AddLayer(pLayerBaseName)
+        comp.Layer = AddCheckCongfingName(pLayerBaseName)
     End Sub
 
     Private Sub Cmd_中止_Click(sender As Object, e As EventArgs) Handles Cmd_中止.Click

@@ -1,3 +1,4 @@
+Imports System.Runtime.InteropServices
 Module INISetting
     'INIファイル定数設定
     Public Const INI_FileName As String = "SetDefault.ini"
@@ -10,14 +11,14 @@ Module INISetting
     Public Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
     Public Declare Function GetPrivateProfileString _
         Lib "kernel32" Alias "GetPrivateProfileStringA" _
-        (ByVal lpApplicationName As String, ByVal lpKeyName As String, _
-        ByVal lpDefault As String, ByVal lpReturnedString As String, _
-        ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+        (<MarshalAs(UnmanagedType.LPStr)> ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, _
+        <MarshalAs(UnmanagedType.LPStr)> ByVal lpDefault As String, ByVal lpReturnedString As String, _
+        ByVal nSize As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
     ' 書き込み用の関数の宣言
     Public Declare Function WritePrivateProfileString _
         Lib "kernel32.dll" Alias "WritePrivateProfileStringA" _
-        (ByVal lpAppName As String, ByVal lpKeyName As String, _
-        ByVal lpString As String, ByVal lpFileName As String) As Integer
+        (<MarshalAs(UnmanagedType.LPStr)> ByVal lpAppName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, _
+        <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
 
     Public Function GetIniString(ByVal garSection As String, ByVal garKey As String, ByVal garFileName As String) As String
         Dim returnValue As String

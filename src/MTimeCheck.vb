@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 Module MTimeCheck
     
-    Private Declare Function sShowCountDownDialog Lib "btm64si.dll" Alias "sShowCountDownDialog" _
+    Friend Declare Function sShowCountDownDialog Lib "btm64si.dll" Alias "sShowCountDownDialog" _
         (ByVal szProgramID As String, ByVal sMode As string) As Boolean
 
     Private Declare Function swRegularLicenseCheck2 Lib "btm64si.dll" Alias "swRegularLicenseCheck2" _

@@ -9,6 +9,8 @@ Module INISetting
     Public Const INI_PrOp_Conf As String = "Configuration"
     'ShellExecute
     Public Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    ' The strings that go in are LPStr: a plain ByVal String would be copied back after the call,
+    ' which Mono can't do for text that isn't ASCII.
     Public Declare Function GetPrivateProfileString _
         Lib "kernel32" Alias "GetPrivateProfileStringA" _
         (<MarshalAs(UnmanagedType.LPStr)> ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, _

@@ -2,8 +2,6 @@
 ' SolidWorksTools. SolidWorks is a CAD system and is not rebuilt: these are plain types with only the
 ' members that the add-in calls, doing their work on the state that a caller (a test, the example)
 ' builds: the revision number, the active document, a drawing's views and their components.
-Imports System.Collections.Generic
-Imports System.Linq
 Imports SolidWorks.Interop.swconst
 
 Namespace SolidWorks.Interop.swpublished

@@ -53,18 +53,12 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub ARefusedLicenceMarksTheFailureAndTheTime()
+    Public Sub ARefusedLicenceIsMarkedAndABootSoonAfterStopsBeforeTheDll()
         Registry.CurrentUser.DeleteSubKeyTree(CkitKey, False)
         Assert.False(LicCheck(False))
         Dim key = Registry.CurrentUser.OpenSubKey(CkitKey)
         Assert.Equal("Colection Kit", key.GetValue("02"))
         Assert.InRange((Now - CDate(key.GetValue("01"))).TotalSeconds, -1, 2)
-    End Sub
-
-    <Fact>
-    Public Sub ABootSoonAfterAFailureStopsBeforeTheDllAndOtherChecksGoOn()
-        Registry.CurrentUser.DeleteSubKeyTree(CkitKey, False)
-        Assert.False(LicCheck(False))
         Registry.CurrentUser.DeleteSubKeyTree(BtinfoxKey, False)
 
         Assert.False(LicCheck(True))

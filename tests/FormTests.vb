@@ -9,12 +9,12 @@ Public Class FormTests
     End Function
 
     ' An assembly of two instances of Bolt and one of Nut, in one view of a drawing.
-    Shared Function Assembly(ByRef parts As DrawingComponent(), Optional viewType As Integer = swDrawingViewTypes_e.swDrawingNamedView) As DrawingDoc
+    Shared Function Assembly(ByRef parts As DrawingComponent()) As DrawingDoc
         parts = {Part("Bolt-1"), Part("Bolt-2", "Long"), Part("Nut-1")}
         Dim root = Part("Asm-1")
         root.Children.AddRange(parts)
         Dim doc As New DrawingDoc
-        doc.Views.Add(New View With {.Type = viewType, .Model = root})
+        doc.Views.Add(New View With {.Type = swDrawingViewTypes_e.swDrawingNamedView, .Model = root})
         Return doc
     End Function
 

@@ -113,6 +113,7 @@ Public Class SwAddin
                 DefautDate = CType(CStr(Registryquery.GetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))), Date)
                 Dim tmpTimeSpan As System.TimeSpan = CDate(Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss")) - DefautDate
                 If tmpTimeSpan.TotalSeconds >= 0.5 And tmpTimeSpan.TotalSeconds <= 30 Then
+                    Registryquery.Close()
                     Return False
                 End If
             End If
@@ -128,8 +129,10 @@ Public Class SwAddin
             If Registryquery IsNot Nothing Then
                 Registryquery.SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
             Else
-                Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CKIT\" & PROGRAM_ID).SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
+                Registryquery = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CKIT\" & PROGRAM_ID)
+                Registryquery.SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
             End If
+            Registryquery.Close()
             Return False
         End If
 
@@ -177,6 +180,7 @@ Public Class SwAddin
         'See KB Article 1347 for details: http://browse.solidworks.com/kb/?ID=1347
         GC.Collect()
         GC.WaitForPendingFinalizers()
+        Return True
     End Function
 #End Region
 #Region "UI Callbacks"

@@ -91,12 +91,11 @@ Public Class SwAddin
 #Region "ISwAddin Implementation"
 
     Public Function ConnectToSW(ByVal ThisSW As Object, ByVal Cookie As Integer) As Boolean Implements SolidWorks.Interop.swpublished.SwAddin.ConnectToSW
-        Dim bRet As Boolean
         iSwApp = CType(ThisSW, SldWorks)
         addinID = Cookie
         ' The shared application reference is set before any check, because the license and
         ' version code use it.
-        Ckit.swApplication = CType(ThisSW, SldWorks)
+        Ckit.swApplication = iSwApp
         Dim DefautDate As Date = MTimeCheck.DefautDate
 
         ' This registers the object so that menu callback names such as PririmexLayer resolve to
@@ -164,8 +163,7 @@ Public Class SwAddin
             iSwApp.AddMenuItem3(swDocumentTypes_e.swDocNONE, addinID, "残日数表示" & "@コレクションキットR", -1, "PririmexLkcheck", "", "コレクションキットR", "")
         End If
 
-        bRet = True
-        Return bRet
+        Return True
     End Function
 
     Public Function DisconnectFromSW() As Boolean Implements SolidWorks.Interop.swpublished.SwAddin.DisconnectFromSW
@@ -207,7 +205,7 @@ Public Class SwAddin
         Do Until Mview Is Nothing
             ' Only views with these type codes load their model and are checked for lightweight
             ' components.
-            If Mview.Type = 4 Or Mview.Type = 6 Or Mview.Type = 7 Then
+            If Mview.Type = swDrawingViewTypes_e.swDrawingProjectedView Or Mview.Type = swDrawingViewTypes_e.swDrawingStandardView Or Mview.Type = swDrawingViewTypes_e.swDrawingNamedView Then
                 Mview.LoadModel()
                 If Mview.IsLightweight() Then
                     Dim DialgAns = MsgBox("このアセンブリはライトウェイト構成部品を含んでいます。解除しますか？", MsgBoxStyle.YesNo, TOOLNAME)

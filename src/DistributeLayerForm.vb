@@ -11,23 +11,15 @@ Public Class DistributeLayerForm
     Private ActiveConfigName As String
 
     Private Sub Cmd_実行_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cmd_実行.Click
-        Dim i As Integer
         Dim sVersion As String
         Dim lVersion As Integer
         Dim iPos As Integer
-        Dim vSplit() As String
 
         Dim swView As View
         Dim swDrawcomp As DrawingComponent
         Dim swSubDrawcomp As DrawingComponent
         Dim vDrawCompA
         Dim vDrawcomp
-        Dim vErrors
-        Dim vWarnings
-        Dim boolstatus As Boolean
-        Dim lerrors As Long
-        Dim lwarnings As Long
-        Dim vChildComp
 
         CPNA = New Object(1000) {}
 
@@ -118,8 +110,6 @@ Public Class DistributeLayerForm
             swView = swView.GetNextView()
         Loop
 
-        Dim poo As String = swDoc.GetPathName()
-
         ' 変数の破棄
         swSubDrawcomp = Nothing
         swDrawcomp = Nothing
@@ -133,7 +123,6 @@ Public Class DistributeLayerForm
         On Error Resume Next
         Dim vChildComp
         Dim vSubComp As DrawingComponent
-        Dim ppropName, ppropValue, pResolvedValue, pWasResolved
         Dim ChiCom
         ' This local hides the form field HI, so the recursion leaves the field untouched.
         Dim HI As Integer

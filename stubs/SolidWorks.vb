@@ -84,15 +84,10 @@ Namespace SolidWorks.Interop.sldworks
 
     Public Class ModelDoc2
         Public DocumentType As Integer
-        Public PathName As String = ""
         Private ReadOnly Properties As New Dictionary(Of String, String)
 
         Public Shadows Function [GetType]() As Integer
             Return DocumentType
-        End Function
-
-        Public Function GetPathName() As String
-            Return PathName
         End Function
 
         ' Configuration "" holds the custom properties; a configuration's name, its own.
